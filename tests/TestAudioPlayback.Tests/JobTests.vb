@@ -1,0 +1,152 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+' One test for each job of shared/JOBS.md, through the form as the program opens it.
+Public Class JobTests
+
+    Private Shared Function Played(ByVal vstrFolder As String, ByVal vstrFile As String, ByVal vstrDuration As String, ByVal vintVolume As Integer) As String
+        Return "AudioVideoPlayback.Audio.Play: " & PathAndFile(Folder(vstrFolder), vstrFile) & " (duration " & vstrDuration & " s, volume " & vintVolume & ")"
+    End Function
+
+    Private Shared Function Stopped(ByVal vstrFolder As String, ByVal vstrFile As String, ByVal vstrDuration As String) As String
+        Return "AudioVideoPlayback.Audio.Stop: " & PathAndFile(Folder(vstrFolder), vstrFile) & " (duration " & vstrDuration & " s, volume 0)"
+    End Function
+
+    <Fact>
+    Public Sub Job1_StartFillsTheListsOnceFromTheFolders()
+        Using h As New Harness
+            WriteMp3(PathAndFile(Folder("DirectX"), "a.mp3"), 10)
+            WriteWav(PathAndFile(Folder("DirectX"), "b.wav"), 1)
+            WriteWav(PathAndFile(Folder("AudioPlay"), "c.wav"), 1)
+            WriteMp3(PathAndFile(Folder("AudioPlay"), "d.mp3"), 10)
+            WriteMidi(PathAndFile(Folder("Midi"), "e.mid"))
+            WriteWav(PathAndFile(Folder("Midi"), "f.wav"), 1)
+
+            ' The form the application object opens at its start.
+            Dim app As TestAudioPlayback.My.MyApplication = Global.TestAudioPlayback.My.Application
+            GetType(TestAudioPlayback.My.MyApplication).GetMethod("OnCreateMainForm", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(app, Nothing)
+            h.Show(Global.TestAudioPlayback.My.Forms.frmTestAudioPlayback)
+            Assert.Equal("Audio-Abspielen testen", h.Form.Text)
+
+            GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(h.Form, {EventArgs.Empty})
+
+            Assert.Equal({"b.wav", "a.mp3"}, h.Form.lstDirectX.Items.Cast(Of String)())
+            Assert.Equal({"c.wav", "d.mp3"}, h.Form.lstAudioPlay.Items.Cast(Of String)())
+            Assert.Equal({"e.mid"}, h.Form.lstMidi.Items.Cast(Of String)())
+            Assert.Equal("Methode 1: normal", h.Form.cboDirectXMethod.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Job2_DirectXMethod1PlaysAndASecondClickStopsTheFirst()
+        Using h As New Harness
+            WriteWav(PathAndFile(Folder("DirectX"), "a.wav"), 5)
+            WriteMp3(PathAndFile(Folder("DirectX"), "b.mp3"), 100)
+            h.Show()
+
+            Assert.Null(h.Click(h.Form.lstDirectX, 0))
+            Assert.Null(h.Click(h.Form.lstDirectX, 1))
+
+            Assert.Equal({Played("DirectX", "a.wav", "5.000", 0), Stopped("DirectX", "a.wav", "5.000"), Played("DirectX", "b.mp3", "2.612", 0)}, h.Lines)
+            Assert.Equal(2.612, h.Queue("mDirectX").Duration, 3)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Job3_DirectXMethod2ReadsTheDurationAndPlaysFromTheStart()
+        Using h As New Harness
+            WriteWav(PathAndFile(Folder("DirectX"), "a.wav"), 5)
+            h.Show()
+            h.Form.cboDirectXMethod.SelectedIndex = 1
+
+            Assert.Null(h.Click(h.Form.lstDirectX, 0))
+
+            Assert.Equal({Played("DirectX", "a.wav", "5.000", 0)}, h.Lines)
+            Assert.InRange(h.Queue("mDirectX").DurationPlayed, 0, 1)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Job4_DirectXMethod3PlaysByItselfWithoutSettingTheVolume()
+        Using h As New Harness
+            WriteWav(PathAndFile(Folder("DirectX"), "a.wav"), 5)
+            h.Show()
+            h.Form.cboDirectXMethod.SelectedIndex = 2
+            h.Queue("mDirectX").Volume = 10
+
+            Assert.Null(h.Click(h.Form.lstDirectX, 0))
+
+            Assert.Equal({Played("DirectX", "a.wav", "5.000", 0)}, h.Lines)
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData(0)>
+    <InlineData(1)>
+    <InlineData(2)>
+    Public Sub Jobs2To4_AFileThatIsNoAudioGivesTheMessageAndPlaysNothing(ByVal vintMethod As Integer)
+        Using h As New Harness
+            IO.File.WriteAllText(PathAndFile(Folder("DirectX"), "a.wav"), "no sound")
+            h.Show()
+            h.Form.cboDirectXMethod.SelectedIndex = vintMethod
+
+            Assert.StartsWith("Fehler beim Aufruf von Microsoft.DirectX.AudioVideoPlayback.Audio.FromFile", h.Click(h.Form.lstDirectX, 0))
+
+            Assert.Empty(h.Lines)
+            Assert.Equal(0, h.Queue("mDirectX").Duration)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Job5_AudioPlayReadsTheFileFromItsFolder()
+        Using h As New Harness
+            ' A named pipe: writing to it finishes only when the player opens and reads the file.
+            Dim strPipe As String = PathAndFile(Folder("AudioPlay"), "a.wav")
+            Process.Start("mkfifo", strPipe).WaitForExit()
+            Dim strWav As String = IO.Path.GetTempFileName()
+            WriteWav(strWav, 0.1)
+            Dim prcWrite As Process = Process.Start("sh", "-c ""cat '" & strWav & "' > '" & strPipe & "'""")
+            h.Show()
+
+            Assert.Null(h.Click(h.Form.lstAudioPlay, 0))
+
+            Dim blnRead As Boolean = prcWrite.WaitForExit(10000)
+            If Not blnRead Then prcWrite.Kill()
+            Assert.True(blnRead)
+            Assert.Empty(h.Lines)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Job6_MidiPlaysOnInItsOwnQueueWhileSoundsStart()
+        Using h As New Harness
+            WriteMidi(PathAndFile(Folder("Midi"), "a.mid"))
+            WriteWav(PathAndFile(Folder("DirectX"), "b.wav"), 5)
+            h.Show()
+
+            Assert.Null(h.Click(h.Form.lstMidi, 0))
+            Assert.True(h.Form.cmdStopMidi.Enabled)
+            Assert.Null(h.Click(h.Form.lstDirectX, 0))
+
+            Assert.Equal({Played("Midi", "a.mid", "8.000", 0), Played("DirectX", "b.wav", "5.000", 0)}, h.Lines)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Job7_TheButtonStopsTheMidiAndIsDisabled()
+        Using h As New Harness
+            WriteMidi(PathAndFile(Folder("Midi"), "a.mid"))
+            h.Show()
+            Assert.Null(h.Click(h.Form.lstMidi, 0))
+
+            Assert.Null(Harness.CatchMessage(AddressOf h.Form.cmdStopMidi.PerformClick))
+
+            Assert.Equal(Stopped("Midi", "a.mid", "8.000"), h.Lines.Last())
+            Assert.False(h.Form.cmdStopMidi.Enabled)
+            Assert.Equal(0, h.Queue("mDirectXMidi").Duration)
+        End Using
+    End Sub
+
+End Class

@@ -1,0 +1,61 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+' The rules the jobs rest on: joining paths, the volume scale and clicks that hit no name.
+Public Class RuleTests
+
+    <Theory>
+    <InlineData("/a/b/", "/f.wav", "/a/b/f.wav")>
+    <InlineData("/a/b", "f.wav", "/a/b/f.wav")>
+    <InlineData("", "f.wav", "f.wav")>
+    <InlineData("/a", "", "/a")>
+    <InlineData("/a", "C:\f.wav", "C:\f.wav")>
+    <InlineData("/a", "x//f.wav", "x//f.wav")>
+    Public Sub PathAndFileAndPathAndPathJoinWithOneSeparator(ByVal vstrPath As String, ByVal vstrFile As String, ByVal vstrExpected As String)
+        Assert.Equal(vstrExpected, PathAndFile(vstrPath, vstrFile))
+        Assert.Equal(vstrExpected, PathAndPath(vstrPath, vstrFile))
+    End Sub
+
+    <Theory>
+    <InlineData(100, 0)>
+    <InlineData(10, -5000)>
+    <InlineData(1, -10000)>
+    <InlineData(0, -10000)>
+    <InlineData(150, 0)>
+    Public Sub TheQueueVolumeMapsOntoTheDirectXScale(ByVal vintVolume As Integer, ByVal vintDirectX As Integer)
+        Dim strWav As String = IO.Path.Combine(IO.Path.GetTempPath(), "volume.wav")
+        WriteWav(strWav, 5)
+        Dim q As New clsAudioQueue(clsAudioQueue.menuPlaybackMode.Normal)
+        Dim twrConsole As IO.TextWriter = Console.Out
+        Dim swr As New IO.StringWriter
+        Console.SetOut(swr)
+        Try
+            q.Volume = vintVolume
+            q.StartPlayBack(strWav, 0)
+        Finally
+            Console.SetOut(twrConsole)
+            q.StopPlayback()
+        End Try
+        Assert.EndsWith("volume " & vintDirectX & ")", swr.ToString().Split({Environment.NewLine}, StringSplitOptions.None)(0))
+    End Sub
+
+    <Theory>
+    <InlineData("lstDirectX")>
+    <InlineData("lstAudioPlay")>
+    <InlineData("lstMidi")>
+    Public Sub AClickBelowTheNamesDoesNothing(ByVal vstrList As String)
+        Using h As New Harness
+            WriteWav(PathAndFile(Folder("DirectX"), "a.wav"), 5)
+            WriteWav(PathAndFile(Folder("AudioPlay"), "a.wav"), 5)
+            WriteMidi(PathAndFile(Folder("Midi"), "a.mid"))
+            h.Show()
+            Dim lst As ListBox = DirectCast(h.Form.Controls(vstrList), ListBox)
+
+            Assert.Null(h.Click(lst, -1))
+
+            Assert.Empty(h.Lines)
+            Assert.False(h.Form.cmdStopMidi.Enabled)
+        End Using
+    End Sub
+
+End Class

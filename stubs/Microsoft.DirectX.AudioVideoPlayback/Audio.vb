@@ -115,8 +115,6 @@ Public Class Audio
 
     Public Sub Play()
         SyncLock mobjLock
-            If mblnPlaying Then Exit Sub
-            If mdblStartPosition >= mdblDuration Then mdblStartPosition = 0
             mblnPlaying = True
             mswClock.Restart()
             ScheduleEnding()

@@ -6,12 +6,9 @@ Imports Xunit
 ' One test for each job of shared/JOBS.md, through the form as the program opens it.
 Public Class JobTests
 
-    Private Shared Function Played(ByVal vstrFolder As String, ByVal vstrFile As String, ByVal vstrDuration As String, ByVal vintVolume As Integer) As String
-        Return "AudioVideoPlayback.Audio.Play: " & PathAndFile(Folder(vstrFolder), vstrFile) & " (duration " & vstrDuration & " s, volume " & vintVolume & ")"
-    End Function
-
-    Private Shared Function Stopped(ByVal vstrFolder As String, ByVal vstrFile As String, ByVal vstrDuration As String) As String
-        Return "AudioVideoPlayback.Audio.Stop: " & PathAndFile(Folder(vstrFolder), vstrFile) & " (duration " & vstrDuration & " s, volume 0)"
+    ' The line the stand-in writes for a Play or Stop of the file in the folder.
+    Private Shared Function Reported(ByVal vstrAction As String, ByVal vstrFolder As String, ByVal vstrFile As String, ByVal vstrDuration As String, ByVal vintVolume As Integer) As String
+        Return "AudioVideoPlayback.Audio." & vstrAction & ": " & PathAndFile(Folder(vstrFolder), vstrFile) & " (duration " & vstrDuration & " s, volume " & vintVolume & ")"
     End Function
 
     <Fact>
@@ -49,7 +46,7 @@ Public Class JobTests
             Assert.Null(h.Click(h.Form.lstDirectX, 0))
             Assert.Null(h.Click(h.Form.lstDirectX, 1))
 
-            Assert.Equal({Played("DirectX", "a.wav", "5.000", 0), Stopped("DirectX", "a.wav", "5.000"), Played("DirectX", "b.mp3", "2.612", 0)}, h.Lines)
+            Assert.Equal({Reported("Play", "DirectX", "a.wav", "5.000", 0), Reported("Stop", "DirectX", "a.wav", "5.000", 0), Reported("Play", "DirectX", "b.mp3", "2.612", 0)}, h.Lines)
             Assert.Equal(2.612, h.Queue("mDirectX").Duration, 3)
         End Using
     End Sub
@@ -63,7 +60,7 @@ Public Class JobTests
 
             Assert.Null(h.Click(h.Form.lstDirectX, 0))
 
-            Assert.Equal({Played("DirectX", "a.wav", "5.000", 0)}, h.Lines)
+            Assert.Equal({Reported("Play", "DirectX", "a.wav", "5.000", 0)}, h.Lines)
             Assert.InRange(h.Queue("mDirectX").DurationPlayed, 0, 1)
         End Using
     End Sub
@@ -78,7 +75,7 @@ Public Class JobTests
 
             Assert.Null(h.Click(h.Form.lstDirectX, 0))
 
-            Assert.Equal({Played("DirectX", "a.wav", "5.000", 0)}, h.Lines)
+            Assert.Equal({Reported("Play", "DirectX", "a.wav", "5.000", 0)}, h.Lines)
         End Using
     End Sub
 
@@ -130,7 +127,7 @@ Public Class JobTests
             Assert.True(h.Form.cmdStopMidi.Enabled)
             Assert.Null(h.Click(h.Form.lstDirectX, 0))
 
-            Assert.Equal({Played("Midi", "a.mid", "8.000", 0), Played("DirectX", "b.wav", "5.000", 0)}, h.Lines)
+            Assert.Equal({Reported("Play", "Midi", "a.mid", "8.000", 0), Reported("Play", "DirectX", "b.wav", "5.000", 0)}, h.Lines)
         End Using
     End Sub
 
@@ -143,7 +140,7 @@ Public Class JobTests
 
             Assert.Null(Harness.CatchMessage(AddressOf h.Form.cmdStopMidi.PerformClick))
 
-            Assert.Equal(Stopped("Midi", "a.mid", "8.000"), h.Lines.Last())
+            Assert.Equal(Reported("Stop", "Midi", "a.mid", "8.000", 0), h.Lines.Last())
             Assert.False(h.Form.cmdStopMidi.Enabled)
             Assert.Equal(0, h.Queue("mDirectXMidi").Duration)
         End Using

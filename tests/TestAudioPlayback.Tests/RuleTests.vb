@@ -23,20 +23,16 @@ Public Class RuleTests
     <InlineData(0, -10000)>
     <InlineData(150, 0)>
     Public Sub TheQueueVolumeMapsOntoTheDirectXScale(ByVal vintVolume As Integer, ByVal vintDirectX As Integer)
-        Dim strWav As String = IO.Path.Combine(IO.Path.GetTempPath(), "volume.wav")
-        WriteWav(strWav, 5)
-        Dim q As New clsAudioQueue(clsAudioQueue.menuPlaybackMode.Normal)
-        Dim twrConsole As IO.TextWriter = Console.Out
-        Dim swr As New IO.StringWriter
-        Console.SetOut(swr)
-        Try
+        Using h As New Harness
+            Dim strWav As String = PathAndFile(Folder("DirectX"), "a.wav")
+            WriteWav(strWav, 5)
+            Dim q As New clsAudioQueue(clsAudioQueue.menuPlaybackMode.Normal)
             q.Volume = vintVolume
             q.StartPlayBack(strWav, 0)
-        Finally
-            Console.SetOut(twrConsole)
             q.StopPlayback()
-        End Try
-        Assert.EndsWith("volume " & vintDirectX & ")", swr.ToString().Split({Environment.NewLine}, StringSplitOptions.None)(0))
+
+            Assert.EndsWith("volume " & vintDirectX & ")", h.Lines(0))
+        End Using
     End Sub
 
     <Theory>

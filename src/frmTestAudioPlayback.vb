@@ -99,7 +99,12 @@ Friend Class frmTestAudioPlayback
 
         strPathFile = PathAndFile(mstrPATH_AUDIOPLAY, strFile)
 
-        My.Computer.Audio.Play(strPathFile, AudioPlayMode.Background)
+        ' Audio.Play takes only WAV data and throws for an .mp3 from this list.
+        Try
+            My.Computer.Audio.Play(strPathFile, AudioPlayMode.Background)
+        Catch ex As Exception
+            MsgBox("Fehler beim Aufruf von My.Computer.Audio.Play: " & ex.Message)
+        End Try
 
     End Sub
 

@@ -785,7 +785,7 @@ Module modCommonFile
         ' Control characters from a key press count as valid so keys such as Backspace still reach
         ' the text box.
         If vblnFromKeyPress And vchrChar < " "c Then Return False
-        blnIDC = (InStr(New String(System.IO.Path.GetInvalidFileNameChars), vchrChar) > 0)
+        blnIDC = (InStr(New String(System.IO.Path.GetInvalidFileNameChars), vchrChar) > 0) Or (vblnDisallowDot And vchrChar = "."c)
         Return blnIDC
     End Function
 
@@ -796,7 +796,7 @@ Module modCommonFile
         Return 0
     End Function
 
-    Friend Function FileCount(vstrPath As String, Optional vstrSearchPattern As String = "") As Integer
+    Friend Function FileCount(vstrPath As String, Optional vstrSearchPattern As String = "*") As Integer
         If PathExists(vstrPath) Then
             Return System.IO.Directory.GetFiles(vstrPath, vstrSearchPattern).Length
         End If
@@ -822,9 +822,9 @@ Module modCommonFile
         Catch Excp As Exception
             MsgBox("Fehler beim Einlesen der Excel-Tabelle!")
         Finally
-            ocnConn.Close()
-            odaAdap.Dispose()
-            ocnConn.Dispose()
+            If Not ocnConn Is Nothing Then ocnConn.Close()
+            If Not odaAdap Is Nothing Then odaAdap.Dispose()
+            If Not ocnConn Is Nothing Then ocnConn.Dispose()
         End Try
         Return dtbTable
     End Function

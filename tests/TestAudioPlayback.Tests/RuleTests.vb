@@ -1,7 +1,8 @@
 Imports System.Windows.Forms
 Imports Xunit
 
-' The rules the jobs rest on: joining paths, the volume scale and clicks that hit no name.
+' The rules the jobs rest on: joining paths, the volume scale and clicks that hit no name; and the
+' file helpers beside PathAndFile.
 Public Class RuleTests
 
     <Theory>
@@ -52,6 +53,23 @@ Public Class RuleTests
             Assert.Empty(h.Lines)
             Assert.False(h.Form.cmdStopMidi.Enabled)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub FileCountWithoutAPatternCountsEveryFile()
+        Using h As New Harness
+            WriteWav(PathAndFile(Folder("DirectX"), "a.wav"), 1)
+            WriteMidi(PathAndFile(Folder("DirectX"), "b.mid"))
+
+            Assert.Equal(2, FileCount(Folder("DirectX")))
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData(False, False)>
+    <InlineData(True, True)>
+    Public Sub ADotIsAnInvalidFileNameCharOnlyWhenDisallowed(ByVal vblnDisallowDot As Boolean, ByVal vblnExpected As Boolean)
+        Assert.Equal(vblnExpected, IsInvalidFileNameChar("."c, False, vblnDisallowDot))
     End Sub
 
 End Class

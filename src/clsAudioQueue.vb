@@ -66,6 +66,7 @@ Friend Class clsAudioQueue
                     maudPlayback.SeekCurrentPosition(0, Microsoft.DirectX.AudioVideoPlayback.SeekPositionFlags.AbsolutePositioning)
                 Catch ex As Exception
                     MsgBox("Fehler beim Aufruf von AudioPlayback.SeekCurrentPosition: " & ex.Message)
+                    maudPlayback.Dispose()
                     maudPlayback = Nothing
                     Exit Sub
                 End Try

@@ -258,7 +258,7 @@ Partial Module modCommonVar
             Return New System.Drawing.Font(prototype, newStyle)
         Catch ex As Exception
             Return New System.Drawing.Font( _
-             System.Drawing.FontFamily.GenericSansSerif, prototype.Size, prototype.Style, prototype.Unit, prototype.GdiCharSet)
+             System.Drawing.FontFamily.GenericSansSerif, prototype.Size, newStyle, prototype.Unit, prototype.GdiCharSet)
         End Try
     End Function
     ''' <summary>

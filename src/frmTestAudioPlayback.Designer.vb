@@ -22,7 +22,7 @@ Partial Class frmTestAudioPlayback
         Me.lstDirectX = New System.Windows.Forms.ListBox
         Me.lstAudioPlay = New System.Windows.Forms.ListBox
         Me.lblDirectX = New System.Windows.Forms.Label
-        Me.Label1 = New System.Windows.Forms.Label
+        Me.lblAudioPlay = New System.Windows.Forms.Label
         Me.cmdStopMidi = New System.Windows.Forms.Button
         Me.lstMidi = New System.Windows.Forms.ListBox
         Me.lblMidi = New System.Windows.Forms.Label
@@ -54,14 +54,14 @@ Partial Class frmTestAudioPlayback
         Me.lblDirectX.TabIndex = 3
         Me.lblDirectX.Text = "A) Abspielen mit DirectX"
         '
-        'Label1
+        'lblAudioPlay
         '
-        Me.Label1.AutoSize = True
-        Me.Label1.Location = New System.Drawing.Point(232, 16)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(135, 13)
-        Me.Label1.TabIndex = 4
-        Me.Label1.Text = "B) Abspielen mit Audio.Play"
+        Me.lblAudioPlay.AutoSize = True
+        Me.lblAudioPlay.Location = New System.Drawing.Point(232, 16)
+        Me.lblAudioPlay.Name = "lblAudioPlay"
+        Me.lblAudioPlay.Size = New System.Drawing.Size(135, 13)
+        Me.lblAudioPlay.TabIndex = 4
+        Me.lblAudioPlay.Text = "B) Abspielen mit Audio.Play"
         '
         'cmdStopMidi
         '
@@ -109,7 +109,7 @@ Partial Class frmTestAudioPlayback
         Me.Controls.Add(Me.lblMidi)
         Me.Controls.Add(Me.lstMidi)
         Me.Controls.Add(Me.cmdStopMidi)
-        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.lblAudioPlay)
         Me.Controls.Add(Me.lblDirectX)
         Me.Controls.Add(Me.lstAudioPlay)
         Me.Controls.Add(Me.lstDirectX)
@@ -125,7 +125,7 @@ Partial Class frmTestAudioPlayback
     Friend WithEvents lstDirectX As System.Windows.Forms.ListBox
     Friend WithEvents lstAudioPlay As System.Windows.Forms.ListBox
     Friend WithEvents lblDirectX As System.Windows.Forms.Label
-    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents lblAudioPlay As System.Windows.Forms.Label
     Friend WithEvents cmdStopMidi As System.Windows.Forms.Button
     Friend WithEvents lstMidi As System.Windows.Forms.ListBox
     Friend WithEvents lblMidi As System.Windows.Forms.Label

@@ -41,7 +41,7 @@ Friend Class frmTestAudioPlayback
         
     End Sub
 
-    Private Sub Form1_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+    Private Sub frmTestAudioPlayback_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
 
         ' Activated fires each time the form regains focus, so this flag fills the lists only once
         ' and keeps entries from being added twice.

@@ -121,16 +121,16 @@ Module modCommonVar
             IIfInt = vintFalseInteger
         End If
     End Function
-    Friend Function IIfLng(ByVal vblnCond As Boolean, ByVal vintTrueLong As Long, ByVal vintFalseLong As Long) As Long
+    Friend Function IIfLng(ByVal vblnCond As Boolean, ByVal vlngTrueLong As Long, ByVal vlngFalseLong As Long) As Long
         '       (XBASIC-LIKE) "IMMEDIATE-IF" (AS A FUNCTION ABLE TO TREAT LONGs)
-        '       IF "vblnCond" IS TRUE, RETURNs "vintTrueLong"; OTHERWISE RETURNS "vintFalseLong"
+        '       IF "vblnCond" IS TRUE, RETURNs "vlngTrueLong"; OTHERWISE RETURNS "vlngFalseLong"
         '       CALLED BY:       (USER DEFINED FUNCTIONS)
         '       WHEN WANT TO CHECK FOR NULL VALUES, LOGIC IS: IIf(IsDBNull(obj),Nothing,DirectCast(obj,type))
 
         If vblnCond Then
-            IIfLng = vintTrueLong
+            IIfLng = vlngTrueLong
         Else
-            IIfLng = vintFalseLong
+            IIfLng = vlngFalseLong
         End If
     End Function
     Friend Function IIfSho(ByVal vblnCond As Boolean, ByVal vshoTrueShort As Short, ByVal vshoFalseShort As Short) As Short
@@ -1511,14 +1511,14 @@ Module modCommonVar
         rsngValue1 = rsngValue2
         rsngValue2 = sngTemp
     End Sub
-    Friend Sub SwapDbl(ByRef rsngValue1 As Double, ByRef rsngValue2 As Double)
+    Friend Sub SwapDbl(ByRef rdblValue1 As Double, ByRef rdblValue2 As Double)
         ' *** VAR ***
-        Dim sngTemp As Double
+        Dim dblTemp As Double
         ' *** VAR ***
 
-        sngTemp = rsngValue1
-        rsngValue1 = rsngValue2
-        rsngValue2 = sngTemp
+        dblTemp = rdblValue1
+        rdblValue1 = rdblValue2
+        rdblValue2 = dblTemp
     End Sub
     Friend Sub SwapStr(ByRef rstrStr1 As String, ByRef rstrStr2 As String)
         '       swaps values of two strings
@@ -1577,16 +1577,16 @@ Module modCommonVar
         '       CREATES FONTSTYLE INSTANCE FROM FOUR BOOLEAN VARIABLES
 
         ' *** VAR ***
-        Dim ftsFonstStyle As FontStyle
+        Dim ftsFontStyle As FontStyle
         ' *** END VAR ***
 
-        ftsFonstStyle = FontStyle.Regular
-        If blnBold Then ftsFonstStyle = ftsFonstStyle Or FontStyle.Bold
-        If blnItalic Then ftsFonstStyle = ftsFonstStyle Or FontStyle.Italic
-        If blnUnderline Then ftsFonstStyle = ftsFonstStyle Or FontStyle.Underline
-        If blnStrikeout Then ftsFonstStyle = ftsFonstStyle Or FontStyle.Strikeout
+        ftsFontStyle = FontStyle.Regular
+        If blnBold Then ftsFontStyle = ftsFontStyle Or FontStyle.Bold
+        If blnItalic Then ftsFontStyle = ftsFontStyle Or FontStyle.Italic
+        If blnUnderline Then ftsFontStyle = ftsFontStyle Or FontStyle.Underline
+        If blnStrikeout Then ftsFontStyle = ftsFontStyle Or FontStyle.Strikeout
 
-        FontStyleOfBln = ftsFonstStyle
+        FontStyleOfBln = ftsFontStyle
     End Function
 #End Region
 

@@ -626,7 +626,7 @@ Module modCommonFile
         Dim intRN As Integer
         intRN = 0
         For intN = vintIndex + vintCount - 1 To vintIndex Step -1
-            If intN < vbytArray.Length Then intRN += CInt(vbytArray(intN))
+            If intN < vbytArray.Length Then intRN += vbytArray(intN)
             If intN > vintIndex Then intRN *= 256
         Next
         Return intRN
@@ -653,7 +653,7 @@ Module modCommonFile
         Dim intN As Integer, intRN As Integer
         intRN = 0
         For intN = vintIndex To vintIndex + vintCount - 1
-            If intN < vbytArray.Length Then intRN += CInt(vbytArray(intN))
+            If intN < vbytArray.Length Then intRN += vbytArray(intN)
             If intN < vintIndex + vintCount - 1 Then intRN *= 256
         Next
         Return intRN

@@ -66,9 +66,9 @@ Module modCommonVar
 
         If Len(rstrIStr) <> vintFixedLen Then
             If Len(rstrIStr) < vintFixedLen Then
-                rstrIStr = rstrIStr & Space(CInt(vintFixedLen - Len(rstrIStr)))
+                rstrIStr = rstrIStr & Space(vintFixedLen - Len(rstrIStr))
             Else
-                rstrIStr = Left(rstrIStr, CInt(vintFixedLen))
+                rstrIStr = Left(rstrIStr, vintFixedLen)
             End If
         End If
     End Sub
@@ -1094,7 +1094,7 @@ Module modCommonVar
         '       IF CONVERSION WENT WRONG, RETURNS VDBLERRORVAL
 
         Try
-            DataDbl = CType(Val(vstrDataStr), Double)
+            DataDbl = Val(vstrDataStr)
         Catch ex As Exception
             DataDbl = vdblErrorVal
         End Try
@@ -1105,9 +1105,9 @@ Module modCommonVar
 
         If vblnReplaceCommaFirst Then
             ' Uses the same comma rule as the Single overload.
-            DataDbl = CType(Val(SReplace(vstrDataStr, ",", ".")), Double)
+            DataDbl = Val(SReplace(vstrDataStr, ",", "."))
         Else
-            DataDbl = CType(Val(vstrDataStr), Double)
+            DataDbl = Val(vstrDataStr)
         End If
     End Function
     Friend Function DataDec(ByVal vstrDataStr As String, Optional ByVal vdecErrorVal As Decimal = Nothing) As Decimal
@@ -1388,7 +1388,7 @@ Module modCommonVar
                 CultStrDigits = Right(strRes, vintNDigits)
             End If
         Else
-            CultStrDigits = New String("0"c, CInt(vintNDigits - strRes.Length)) & strRes
+            CultStrDigits = New String("0"c, vintNDigits - strRes.Length) & strRes
         End If
     End Function
     'data functions casting to invariant string
@@ -1413,7 +1413,7 @@ Module modCommonVar
                 DataStrDigits = Right(strRes, vintNDigits)
             End If
         Else
-            DataStrDigits = New String("0"c, CInt(vintNDigits - strRes.Length)) & strRes
+            DataStrDigits = New String("0"c, vintNDigits - strRes.Length) & strRes
         End If
     End Function
     Friend Function DataStrDigits(ByVal vlngNum As Long, ByVal vintNDigits As Integer, _
@@ -1435,7 +1435,7 @@ Module modCommonVar
                 DataStrDigits = Right(strRes, vintNDigits)
             End If
         Else
-            DataStrDigits = New String("0"c, CInt(vintNDigits - strRes.Length)) & strRes
+            DataStrDigits = New String("0"c, vintNDigits - strRes.Length) & strRes
         End If
     End Function
     ''' <summary>
@@ -1451,7 +1451,7 @@ Module modCommonVar
         '       Left(vstrText,vintCutFrom-1) + Mid(vstrtext,vintcutTo+1) (no overlapping)
         '       CALLED BY:       other string functions
 
-        StrWithoutMid = Left(vstrText, CInt(vintCutFrom - 1)) & Mid(vstrText, CInt(vintCutTo + 1))
+        StrWithoutMid = Left(vstrText, vintCutFrom - 1) & Mid(vstrText, vintCutTo + 1)
         'NUM_SEP is not overlapping, so VBlen(vstrSeparator) = Len(vstrSeparator) - 1,
         ' in particular: vintCutFrom = vintCutTo + 1 corresponds to the separator to next element
         ' important: "unoverlapping" num sep allow to identify numeric elements: in fact ocx elements can be infinite!

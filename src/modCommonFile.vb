@@ -317,11 +317,10 @@ Module modCommonFile
     ''' </summary>
     Friend Function NumToRevString(vintNum As Integer) As String
         Dim intI As Integer
-        Dim strNum As String, intN As Integer
+        Dim strNum As String
         strNum = ""
         For intI = 1 To 4
-            intN = vintNum And 255
-            strNum = strNum & ChrO(intN)
+            strNum = strNum & ChrO(vintNum And 255)
             vintNum = vintNum \ 256
         Next
         Return strNum
@@ -528,17 +527,15 @@ Module modCommonFile
     End Function
 
     Friend Function SecureKill(vstrPathFile As String) As Short
-        Dim shoResp As Short
         ' Empty names and wildcards are refused with -1. File.Delete does not throw for a missing
         ' file, so that case returns 0.
         If vstrPathFile = "" Or InStr(vstrPathFile, "*") > 0 Then Return -1
         Try 'Löscht eine Datei
             System.IO.File.Delete(vstrPathFile)
-            shoResp = 0
+            Return 0
         Catch Excp As Exception
-            shoResp = -1
+            Return -1
         End Try
-        Return shoResp
     End Function
 
     Friend Function SecureKillPath(vstrPath As String, vblnRecursive As Boolean) As Short
@@ -781,12 +778,10 @@ Module modCommonFile
     Friend Function IsInvalidFileNameChar(vchrChar As Char, vblnFromKeyPress As Boolean, vblnDisallowDot As Boolean) As Boolean
         'Rückgabe: True wenn das Zeichen keinen gültigen Dateinamen-Char darstellt.
         '  Gibt False zurück, wenn vblnFromKeyPress=True und vchrChar<Chr(32)
-        Dim blnIDC As Boolean
         ' Control characters from a key press count as valid so keys such as Backspace still reach
         ' the text box.
         If vblnFromKeyPress And vchrChar < " "c Then Return False
-        blnIDC = (InStr(New String(System.IO.Path.GetInvalidFileNameChars), vchrChar) > 0) Or (vblnDisallowDot And vchrChar = "."c)
-        Return blnIDC
+        Return (InStr(New String(System.IO.Path.GetInvalidFileNameChars), vchrChar) > 0) Or (vblnDisallowDot And vchrChar = "."c)
     End Function
 
     Friend Function SubDirCount(vstrPath As String) As Integer

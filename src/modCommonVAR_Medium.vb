@@ -103,14 +103,12 @@ Partial Module modCommonVar
         '       (this is obvious for 5-numbers ordering)
 
         ' *** VAR ***
-        Dim shoNum1 As Short
         ' *** END VAR ***
-        shoNum1 = vshoShort1
 
 
-        If shoNum1 < vshoShort2 Then NumComp = -1 : Exit Function
-        If shoNum1 > vshoShort2 Then NumComp = 1 : Exit Function
-        If shoNum1 = vshoShort2 Then NumComp = 0 : Exit Function
+        If vshoShort1 < vshoShort2 Then NumComp = -1 : Exit Function
+        If vshoShort1 > vshoShort2 Then NumComp = 1 : Exit Function
+        If vshoShort1 = vshoShort2 Then NumComp = 0 : Exit Function
     End Function
     ''' <summary>
     ''' The result comes from direct comparisons, not from subtracting, so extreme pairs such as
@@ -124,14 +122,12 @@ Partial Module modCommonVar
         '       (this is obvious for 5-numbers ordering)
 
         ' *** VAR ***
-        Dim intNum1 As Integer
         ' *** END VAR ***
 
-        intNum1 = vintInteger1
 
-        If intNum1 < vintInteger2 Then NumComp = -1 : Exit Function
-        If intNum1 > vintInteger2 Then NumComp = 1 : Exit Function
-        If intNum1 = vintInteger2 Then NumComp = 0 : Exit Function
+        If vintInteger1 < vintInteger2 Then NumComp = -1 : Exit Function
+        If vintInteger1 > vintInteger2 Then NumComp = 1 : Exit Function
+        If vintInteger1 = vintInteger2 Then NumComp = 0 : Exit Function
     End Function
     Friend Function NumComp(ByVal vlngLong1 As Long, ByVal vlngLong2 As Long) As Integer
         '       WAS TRUE BASIC FUNCTION: Function Comp (Num1 as double,Num2 as double) binary
@@ -141,14 +137,12 @@ Partial Module modCommonVar
         '       (this is obvious for 5-numbers ordering)
 
         ' *** VAR ***
-        Dim lngNum1 As Long
         ' *** END VAR ***
-        lngNum1 = vlngLong1
 
 
-        If lngNum1 < vlngLong2 Then NumComp = -1 : Exit Function
-        If lngNum1 > vlngLong2 Then NumComp = 1 : Exit Function
-        If lngNum1 = vlngLong2 Then NumComp = 0 : Exit Function
+        If vlngLong1 < vlngLong2 Then NumComp = -1 : Exit Function
+        If vlngLong1 > vlngLong2 Then NumComp = 1 : Exit Function
+        If vlngLong1 = vlngLong2 Then NumComp = 0 : Exit Function
     End Function
     ''' <summary>
     ''' As with the Double overload, a NaN argument falls through all three tests and the result is
@@ -162,15 +156,13 @@ Partial Module modCommonVar
         '       (this is obvious for 5-numbers ordering)
 
         ' *** VAR ***
-        Dim sngNum1 As Single
         ' *** END VAR ***
 
-        sngNum1 = vsngSingle1
 
 
-        If sngNum1 < vsngSingle2 Then NumComp = -1 : Exit Function
-        If sngNum1 > vsngSingle2 Then NumComp = 1 : Exit Function
-        If sngNum1 = vsngSingle2 Then NumComp = 0 : Exit Function
+        If vsngSingle1 < vsngSingle2 Then NumComp = -1 : Exit Function
+        If vsngSingle1 > vsngSingle2 Then NumComp = 1 : Exit Function
+        If vsngSingle1 = vsngSingle2 Then NumComp = 0 : Exit Function
     End Function
     ''' <summary>
     ''' If either value is NaN, none of the three tests holds and nothing is assigned, so the
@@ -184,15 +176,13 @@ Partial Module modCommonVar
         '       (this is obvious for 5-numbers ordering)
 
         ' *** VAR ***
-        Dim dblDouble1 As Double
         ' *** END VAR ***
 
-        dblDouble1 = vdblDouble1
 
 
-        If dblDouble1 < vdblDouble2 Then NumComp = -1 : Exit Function
-        If dblDouble1 > vdblDouble2 Then NumComp = 1 : Exit Function
-        If dblDouble1 = vdblDouble2 Then NumComp = 0 : Exit Function
+        If vdblDouble1 < vdblDouble2 Then NumComp = -1 : Exit Function
+        If vdblDouble1 > vdblDouble2 Then NumComp = 1 : Exit Function
+        If vdblDouble1 = vdblDouble2 Then NumComp = 0 : Exit Function
     End Function
     ''' <summary>
     ''' DateTime comparison looks only at the ticks, not at Kind, so a local and a UTC value with
@@ -206,14 +196,12 @@ Partial Module modCommonVar
         '       (this is obvious for 5-numbers ordering)
 
         ' *** VAR ***
-        Dim dtmDate1 As DateTime
         ' *** END VAR ***
-        dtmDate1 = vdtmDate1
 
 
-        If dtmDate1 < vdtmDate2 Then NumComp = -1 : Exit Function
-        If dtmDate1 > vdtmDate2 Then NumComp = 1 : Exit Function
-        If dtmDate1 = vdtmDate2 Then NumComp = 0 : Exit Function
+        If vdtmDate1 < vdtmDate2 Then NumComp = -1 : Exit Function
+        If vdtmDate1 > vdtmDate2 Then NumComp = 1 : Exit Function
+        If vdtmDate1 = vdtmDate2 Then NumComp = 0 : Exit Function
     End Function
 
 #End Region

@@ -669,12 +669,10 @@ Module modCommonVar
         '       CALLED BY:  (user-defined functions)
 
         ' *** VAR ***
-        Dim colSysColor As System.Drawing.Color
 
         ' *** END VAR ***
 
-        colSysColor = System.Drawing.Color.FromArgb(CInt(vcolCol.R), CInt(vcolCol.G), CInt(vcolCol.B))
-        RGBCol = colSysColor
+        RGBCol = System.Drawing.Color.FromArgb(vcolCol.R, vcolCol.G, vcolCol.B)
     End Function
 
     ''' <summary>

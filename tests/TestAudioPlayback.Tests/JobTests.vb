@@ -3,7 +3,7 @@ Imports Xunit
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-' One test for each job of shared/JOBS.md, through the form as the program opens it.
+' One test for each thing the window does, through the form as the program opens it.
 Public Class JobTests
 
     ' The line the stand-in writes for a Play or Stop of the file in the folder.
@@ -12,7 +12,7 @@ Public Class JobTests
     End Function
 
     <Fact>
-    Public Sub Job1_StartFillsTheListsOnceFromTheFolders()
+    Public Sub StartFillsTheListsOnceFromTheFolders()
         Using h As New Harness
             WriteMp3(PathAndFile(Folder("DirectX"), "a.mp3"), 10)
             WriteWav(PathAndFile(Folder("DirectX"), "b.wav"), 1)
@@ -37,7 +37,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job2_DirectXMethod1PlaysAndASecondClickStopsTheFirst()
+    Public Sub DirectXMethod1PlaysAndASecondClickStopsTheFirst()
         Using h As New Harness
             WriteWav(PathAndFile(Folder("DirectX"), "a.wav"), 5)
             WriteMp3(PathAndFile(Folder("DirectX"), "b.mp3"), 100)
@@ -52,7 +52,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job3_DirectXMethod2ReadsTheDurationAndPlaysFromTheStart()
+    Public Sub DirectXMethod2ReadsTheDurationAndPlaysFromTheStart()
         Using h As New Harness
             WriteWav(PathAndFile(Folder("DirectX"), "a.wav"), 5)
             h.Show()
@@ -66,7 +66,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job4_DirectXMethod3PlaysByItselfWithoutSettingTheVolume()
+    Public Sub DirectXMethod3PlaysByItselfWithoutSettingTheVolume()
         Using h As New Harness
             WriteWav(PathAndFile(Folder("DirectX"), "a.wav"), 5)
             h.Show()
@@ -83,7 +83,7 @@ Public Class JobTests
     <InlineData(0)>
     <InlineData(1)>
     <InlineData(2)>
-    Public Sub Jobs2To4_AFileThatIsNoAudioGivesTheMessageAndPlaysNothing(ByVal vintMethod As Integer)
+    Public Sub AFileThatIsNoAudioGivesTheMessageAndPlaysNothing(ByVal vintMethod As Integer)
         Using h As New Harness
             IO.File.WriteAllText(PathAndFile(Folder("DirectX"), "a.wav"), "no sound")
             h.Show()
@@ -97,7 +97,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job5_AudioPlayReadsTheFileFromItsFolder()
+    Public Sub AudioPlayReadsTheFileFromItsFolder()
         Using h As New Harness
             ' A named pipe: writing to it finishes only when the player opens and reads the file.
             Dim strPipe As String = PathAndFile(Folder("AudioPlay"), "a.wav")
@@ -117,7 +117,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job6_MidiPlaysOnInItsOwnQueueWhileSoundsStart()
+    Public Sub MidiPlaysOnInItsOwnQueueWhileSoundsStart()
         Using h As New Harness
             WriteMidi(PathAndFile(Folder("Midi"), "a.mid"))
             WriteWav(PathAndFile(Folder("DirectX"), "b.wav"), 5)
@@ -132,7 +132,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job7_TheButtonStopsTheMidiAndIsDisabled()
+    Public Sub TheButtonStopsTheMidiAndIsDisabled()
         Using h As New Harness
             WriteMidi(PathAndFile(Folder("Midi"), "a.mid"))
             h.Show()

@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 Imports Xunit
 
-' The rules the jobs rest on: joining paths, the volume scale and clicks that hit no name; and the
+' The rules the window rests on: joining paths, the volume scale and clicks that hit no name; and the
 ' file helpers beside PathAndFile.
 Public Class RuleTests
 

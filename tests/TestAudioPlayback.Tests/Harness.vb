@@ -50,7 +50,7 @@ End Module
 Friend NotInheritable Class Harness
     Implements IDisposable
 
-    Private Const NONPUBLIC As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+    Friend Const NONPUBLIC As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
 
     Friend Form As frmTestAudioPlayback
     Friend ReadOnly Output As New IO.StringWriter

@@ -23,11 +23,11 @@ Public Class JobTests
 
             ' The form the application object opens at its start.
             Dim app As TestAudioPlayback.My.MyApplication = Global.TestAudioPlayback.My.Application
-            GetType(TestAudioPlayback.My.MyApplication).GetMethod("OnCreateMainForm", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(app, Nothing)
+            GetType(TestAudioPlayback.My.MyApplication).GetMethod("OnCreateMainForm", Harness.NONPUBLIC).Invoke(app, Nothing)
             h.Show(Global.TestAudioPlayback.My.Forms.frmTestAudioPlayback)
             Assert.Equal("Audio-Abspielen testen", h.Form.Text)
 
-            GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(h.Form, {EventArgs.Empty})
+            GetType(Form).GetMethod("OnActivated", Harness.NONPUBLIC).Invoke(h.Form, {EventArgs.Empty})
 
             Assert.Equal({"b.wav", "a.mp3"}, h.Form.lstDirectX.Items.Cast(Of String)())
             Assert.Equal({"c.wav", "d.mp3"}, h.Form.lstAudioPlay.Items.Cast(Of String)())
